@@ -118,6 +118,10 @@ Public Class frmMain
     Private Sub ClearCache()
         Try
             System.IO.Directory.Delete(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\GARMIN\MapSource\TileCache", True)
+        Catch ex As Exception
+        End Try
+        ' Each cache is cleared on its own, so a missing MapSource cache does not keep BaseCamp's.
+        Try
             System.IO.Directory.Delete(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData) & "\GARMIN\Basecamp\TileCache", True)
         Catch ex As Exception
 
