@@ -52,6 +52,8 @@ Public Class frmMain
             strPath = key.GetValue("InstallDir").ToString
         Catch ex As Exception
             strPath = ""
+        Finally
+            If key IsNot Nothing Then key.Close()
         End Try
         Return strPath
     End Function
@@ -146,7 +148,7 @@ Public Class frmMain
                 CurrentStream.Read(Buffer, 0, CurrentStream.Length)
                 imTYP.Images.Add(
                     ResourceName.Substring(HowMuchToSkip, ResourceName.Length - 4 - HowMuchToSkip),
-                    Image.FromStream(CurrentStream))
+                    Image.FromStream(New IO.MemoryStream(Buffer)))
                 CurrentStream.Close()
             End If
         Next
