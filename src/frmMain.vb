@@ -82,7 +82,7 @@ Public Class frmMain
             ' name plus one. For "TYP_Hantering, Version=..." IndexOf gives 13, so the skip is 14,
             ' and "TYP_Hantering.Blue.TYP" yields Substring(14, 22 - 4 - 14) = "Blue". This holds
             ' only while the root namespace equals the assembly name.
-            Dim HowMuchToSkip As String = CurrentAssembly.FullName.IndexOf(",") + 1
+            Dim HowMuchToSkip As Integer = CurrentAssembly.FullName.IndexOf(",") + 1
 
             For Each ResourceName In TYPFiles
                 If ResourceName.ToUpper.EndsWith("TYP") Then
@@ -139,7 +139,7 @@ Public Class frmMain
 
         Dim TYPFiles As String() = CurrentAssembly.GetManifestResourceNames()
         Dim ResourceName As String = ""
-        Dim HowMuchToSkip As String = CurrentAssembly.FullName.IndexOf(",") + 1
+        Dim HowMuchToSkip As Integer = CurrentAssembly.FullName.IndexOf(",") + 1
         For Each ResourceName In TYPFiles
             If ResourceName.ToUpper.EndsWith("PNG") Then
                 Dim Buffer(500) As Byte
