@@ -11,11 +11,8 @@ Public Class frmMain
     Private m_GMAPpath As String
 
 
-    Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        Dim v As Version
-        v = System.Reflection.Assembly.GetEntryAssembly.GetName.Version
-        Me.Text = Me.Text & " v" & v.ToString
-        v = Nothing
+    Private Sub frmMain_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+        Me.Text = Me.Text & " v" & System.Reflection.Assembly.GetEntryAssembly.GetName.Version.ToString
         m_InstallPath = GetInstallPath()
         ' The gmap folder is checked only when the registry gives no install folder.
         If m_InstallPath = "" Then
