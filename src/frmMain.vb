@@ -185,8 +185,8 @@ Public Class frmMain
                 Try
                     ' This turns "...\Families\Snowmobile" into "...\Families", so the Snowmobile
                     ' subtree can be deleted from its parent.
-                    Dim X As String = strRegPath.Replace("\Snowmobile", "")
-                    key = key.OpenSubKey(X, True)
+                    Dim strFamiliesPath As String = strRegPath.Replace("\Snowmobile", "")
+                    key = key.OpenSubKey(strFamiliesPath, True)
                     key.DeleteSubKeyTree("Snowmobile")
                 Catch ex As Exception
                     MessageBox.Show("Unable to remove settings in registry" & vbCrLf & ex.Message)
