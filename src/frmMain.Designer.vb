@@ -28,7 +28,7 @@ Partial Class frmMain
         Me.Label1 = New System.Windows.Forms.Label()
         Me.grpAdv = New System.Windows.Forms.GroupBox()
         Me.btnRemoveKarta = New System.Windows.Forms.Button()
-        Me.CheckBox1 = New System.Windows.Forms.CheckBox()
+        Me.chkAdvanced = New System.Windows.Forms.CheckBox()
         Me.imTYP = New System.Windows.Forms.ImageList(Me.components)
         Me.cbImgTyp = New TYP_Hantering.ComboIcon()
         Me.grpAdv.SuspendLayout()
@@ -73,15 +73,15 @@ Partial Class frmMain
         Me.btnRemoveKarta.Text = "Rensa 'Registry' från kartan (ej filer)"
         Me.btnRemoveKarta.UseVisualStyleBackColor = True
         '
-        'CheckBox1
+        'chkAdvanced
         '
-        Me.CheckBox1.AutoSize = True
-        Me.CheckBox1.Location = New System.Drawing.Point(6, 70)
-        Me.CheckBox1.Name = "CheckBox1"
-        Me.CheckBox1.Size = New System.Drawing.Size(175, 17)
-        Me.CheckBox1.TabIndex = 7
-        Me.CheckBox1.Text = "Aktivera avancerade funktioner"
-        Me.CheckBox1.UseVisualStyleBackColor = True
+        Me.chkAdvanced.AutoSize = True
+        Me.chkAdvanced.Location = New System.Drawing.Point(6, 70)
+        Me.chkAdvanced.Name = "chkAdvanced"
+        Me.chkAdvanced.Size = New System.Drawing.Size(175, 17)
+        Me.chkAdvanced.TabIndex = 7
+        Me.chkAdvanced.Text = "Aktivera avancerade funktioner"
+        Me.chkAdvanced.UseVisualStyleBackColor = True
         '
         'imTYP
         '
@@ -106,7 +106,7 @@ Partial Class frmMain
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(272, 179)
         Me.Controls.Add(Me.cbImgTyp)
-        Me.Controls.Add(Me.CheckBox1)
+        Me.Controls.Add(Me.chkAdvanced)
         Me.Controls.Add(Me.grpAdv)
         Me.Controls.Add(Me.Label1)
         Me.Controls.Add(Me.btnInstall)
@@ -125,7 +125,7 @@ Partial Class frmMain
     Friend WithEvents Label1 As Label
     Friend WithEvents grpAdv As GroupBox
     Friend WithEvents btnRemoveKarta As Button
-    Friend WithEvents CheckBox1 As CheckBox
+    Friend WithEvents chkAdvanced As CheckBox
     Friend WithEvents cbImgTyp As ComboIcon
     Friend WithEvents imTYP As ImageList
 End Class

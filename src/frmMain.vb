@@ -200,8 +200,8 @@ Public Class frmMain
         ClearCache()
     End Sub
 
-    Private Sub CheckBox1_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBox1.CheckedChanged
+    Private Sub chkAdvanced_CheckedChanged(sender As Object, e As EventArgs) Handles chkAdvanced.CheckedChanged
         ' The advanced group starts disabled and is enabled only while this box is checked.
-        Me.grpAdv.Enabled = Me.CheckBox1.Checked
+        Me.grpAdv.Enabled = Me.chkAdvanced.Checked
     End Sub
 End Class

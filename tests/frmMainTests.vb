@@ -125,9 +125,9 @@ Public Class frmMainTests
     Public Sub AdvancedBox_EnablesTheAdvancedGroupWhileTicked()
         m_Form.Show()
         Assert.False(m_Form.grpAdv.Enabled)
-        m_Form.CheckBox1.Checked = True
+        m_Form.chkAdvanced.Checked = True
         Assert.True(m_Form.grpAdv.Enabled)
-        m_Form.CheckBox1.Checked = False
+        m_Form.chkAdvanced.Checked = False
         Assert.False(m_Form.grpAdv.Enabled)
     End Sub
 
@@ -141,7 +141,7 @@ Public Class frmMainTests
             m_Form.btnRemoveKarta.PerformClick()
             Assert.Empty(Answerer.Answered)
         End Using
-        m_Form.CheckBox1.Checked = True
+        m_Form.chkAdvanced.Checked = True
         For Each Answers As DialogResult() In {({DialogResult.No}), ({DialogResult.Yes, DialogResult.No})}
             Using New MessageBoxAnswerer(Answers)
                 m_Form.btnRemoveKarta.PerformClick()
